@@ -349,7 +349,7 @@ Partial Public Class mobile_CydeTec_user_step2
             ' Exact "M/d/yyyy" parse with the current culture. Accepted range is one year back
             ' from today through today, inclusive at both ends. A purchase exactly one year ago
             ' passes; one day earlier or any day after today fails.
-            If DateTime.TryParseExact(txtPurchaseDate.Text, "M/d/yyyy", Nothing, Globalization.DateTimeStyles.None, purchaseDate) Then
+            If DateTime.TryParseExact(txtPurchaseDate.Text, "M/d/yyyy", Nothing, System.Globalization.DateTimeStyles.None, purchaseDate) Then
                 If DateTime.Compare(purchaseDate, Date.Today) > 0 Then
                     errorMessage.Append("'Date of purchase' cannot be in the future.")
                     errorCount += 1
