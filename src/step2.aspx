@@ -8,7 +8,7 @@
     <title></title>
     <style>
         body { font-family: sans-serif; margin: 8px; }
-        .baseControl { width: 100%; padding: 4px; margin: 4px 0; }
+        .baseControl { width: 100%; box-sizing: border-box; padding: 4px; margin: 4px 0; }
         .requiredCSS { border: 2px solid #c33; }
         .selectedCSS { border: 2px solid #3a3; }
         .popup { position: fixed; top: 20%; left: 5%; right: 5%; background: #fff; border: 2px solid #333; padding: 12px; }
