@@ -30,11 +30,6 @@ Namespace AjaxControlToolkit
                 Controls.Add(pane)
             Next
         End Sub
-
-        Protected Overrides Sub OnInit(e As EventArgs)
-            MyBase.OnInit(e)
-            EnsureChildControls()
-        End Sub
     End Class
 
     ''' <summary>Shows its header above its content.</summary>
@@ -58,11 +53,6 @@ Namespace AjaxControlToolkit
                 If template IsNot Nothing Then template.InstantiateIn(part)
                 Controls.Add(part)
             Next
-        End Sub
-
-        Protected Overrides Sub OnInit(e As EventArgs)
-            MyBase.OnInit(e)
-            EnsureChildControls()
         End Sub
     End Class
 
