@@ -6,7 +6,7 @@ Namespace MinoLix.Web
 
     ''' <summary>
     ''' The user's profile; web.config names it in &lt;profile inherits&gt;, so these properties are
-    ''' the profile's properties, kept by ProfileProvider.
+    ''' the profile's properties, kept by DatabaseProfileProvider.
     ''' </summary>
     Public Class ProfileCommon
         Inherits ProfileBase
@@ -41,7 +41,7 @@ Namespace MinoLix.Web
     End Class
 
     ''' <summary>Keeps each signed-in user's profile values in the profile_values table.</summary>
-    Public Class ProfileProvider
+    Public Class DatabaseProfileProvider
         Inherits System.Web.Profile.ProfileProvider
 
         Public Overrides Property ApplicationName As String = "/"

@@ -140,6 +140,7 @@ Public Class Step2Tests
         Assert.Contains("An error occurred while attempting to save the page data.", page.Html)
         Dim mail = Directory.GetFiles(pickupFolder).Except(mailsBefore).Single()
         Assert.Contains("Stored procedure returned -1.", File.ReadAllText(mail))
+        Assert.Contains("SavePageData", File.ReadAllText(mail))
         Assert.Equal(0L, Browser.Scalar("select count(*) from carts join users using (user_id) where login_name = 'carol'"))
     End Sub
 
