@@ -1,7 +1,6 @@
 ' Stand-in for the AJAX Control Toolkit, which NuGet does not serve here: the five types that the
 ' step 2 page uses, with only the members its markup sets, each doing the plainest form of its work.
 Imports System.Collections.Generic
-Imports System.ComponentModel
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 
