@@ -364,10 +364,10 @@ Partial Public Class mobile_CydeTec_user_step2
             End If
         End If
 
-        ' No location chosen. A single-item list gets the plain required message; any other count
-        ' gets the multiple-locations message.
+        ' No location chosen. An empty or single-item list gets the plain required message; a
+        ' longer list gets the multiple-locations message.
         If rblDealerLocation.SelectedIndex = -1 Then
-            If rblDealerLocation.Items.Count = 1 Then
+            If rblDealerLocation.Items.Count <= 1 Then
                 errorMessage.Append("'Dealer'").Append(" is a required selection.<br />")
             Else
                 errorMessage.Append("There are multiple locations for this dealer. Please choose the location of the dealer where your tire purchase was made.")
@@ -578,9 +578,8 @@ Partial Public Class mobile_CydeTec_user_step2
                 Me.step2Presenter.GetUniqueIdentifierID(Me.UserID)
             End If
         Else
-            ' Passing False avoids aborting the thread; CompleteRequest skips the rest of the
-            ' pipeline, but this method still runs to its end.
-            HttpContext.Current.Response.Redirect("/mobile/cydetec/Login.aspx", False)
+            ' Ends the response here, so no control event handler runs without a signed-in user.
+            HttpContext.Current.Response.Redirect("/mobile/cydetec/Login.aspx", True)
             HttpContext.Current.ApplicationInstance.CompleteRequest()
 
         End If

@@ -29,6 +29,12 @@ Public Class Step2Tests
     <Fact>
     Public Sub SignedOutVisitGoesToTheSignInPage()
         Assert.Equal("/mobile/cydetec/Login.aspx", New Browser().Open("/step2.aspx").Location)
+
+        ' A filled form posted back without the sign-in cookie saves nothing.
+        Dim signedOut = New Browser().Open("/step2.aspx")
+        signedOut.Html = FillForm(Browser.SignedIn("erin")).Html
+        Assert.Equal("/mobile/cydetec/Login.aspx", signedOut.Click("btnNext", GoodChoices).Location)
+        Assert.Equal(0L, Browser.Scalar("select count(*) from carts join users using (user_id) where login_name = 'erin'"))
     End Sub
 
     <Fact>
