@@ -513,11 +513,11 @@ Partial Public Class mobile_CydeTec_user_step2
         step2Presenter.GetTireSizes(Me.PromotionID, ddlTireModel.SelectedValue)
     End Sub
 
-    Protected Sub LoadVehicleMakeData(ByVal yearD As Integer)
+    Protected Sub LoadVehicleMakeData(ByVal yearID As Integer)
         Dim parameters As String = String.Empty
-        parameters = "yearD=" & yearD.ToString
+        parameters = "yearID=" & yearID.ToString
         Diagnostics.CurrentContext.AddTraceInfo(Me.GetType.Name, "LoadVehicleMakeData", parameters)
-        step2Presenter.GetVehicleMakes(Me.PromotionID, yearD)
+        step2Presenter.GetVehicleMakes(Me.PromotionID, yearID)
     End Sub
 
     Protected Sub LoadVehicleModelData(ByVal promotionID As Integer, ByVal makeID As Integer, ByVal yearID As Integer)
@@ -664,9 +664,9 @@ Partial Public Class mobile_CydeTec_user_step2
         ddlCarMake.Items.Clear() ' Make and Model are cascading, so resetting them
         ddlCarModel.Items.Clear()
 
-        Dim yearD As Integer
-        If ddlYear.SelectedIndex > 0 AndAlso Integer.TryParse(ddlYear.SelectedValue, yearD) Then
-            LoadVehicleMakeData(yearD)
+        Dim yearID As Integer
+        If ddlYear.SelectedIndex > 0 AndAlso Integer.TryParse(ddlYear.SelectedValue, yearID) Then
+            LoadVehicleMakeData(yearID)
         End If
     End Sub
 
