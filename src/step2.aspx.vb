@@ -430,8 +430,7 @@ Partial Public Class mobile_CydeTec_user_step2
         ' A Nullable with no value, so no tire size ID is saved. Model and size are saved by their
         ' display text in the *Other fields, and DisplaySavedSelections finds them again by that
         ' text.
-        Dim tireID As New Nullable(Of Integer)
-        values.TireSizeID = tireID
+        values.TireSizeID = New Nullable(Of Integer)
         values.TireModelOther = ddlTireModel.SelectedItem.Text
         values.TireSizeOther = ddlTireSize.SelectedItem.Text
         values.VehicleYearID = Integer.Parse(ddlYear.SelectedValue)
@@ -564,7 +563,7 @@ Partial Public Class mobile_CydeTec_user_step2
             ' The profile's cart ID overrides the ViewState copy on every request, including
             ' postbacks.
             If Profile.CartID > 0 Then
-                Me.CartID = Integer.Parse(Profile.CartID)
+                Me.CartID = Profile.CartID
             End If
 
             If Not Page.IsPostBack Then
